@@ -61,6 +61,7 @@ Partial Class MainForm
                     Or System.Windows.Forms.AnchorStyles.Bottom)  _
                     Or System.Windows.Forms.AnchorStyles.Left)  _
                     Or System.Windows.Forms.AnchorStyles.Right),System.Windows.Forms.AnchorStyles)
+        Me.listBox1.AllowDrop = true
         Me.listBox1.FormattingEnabled = true
         Me.listBox1.Location = New System.Drawing.Point(0, 32)
         Me.listBox1.Name = "listBox1"

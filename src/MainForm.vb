@@ -298,7 +298,7 @@ Public Class MainForm
             ' A copy goes in above the current item, and the original is removed afterwards. The
             ' selection is then set back to index i.
             Me.listBox1.Items.Insert(i, listBox1.SelectedItem)
-            Me.listBox1.Items.RemoveAt(Me.listBox1.SelectedIndex)
+            Me.listBox1.Items.RemoveAt(i + 2)
 
             Me.listBox1.SelectedIndex = i
         End If
@@ -410,9 +410,10 @@ Public Class MainForm
         Dim tostorestring As String
         tostorestring = ""
         For Each item As String In Me.listBox1.Items
-            tostorestring = tostorestring & item & Environment.NewLine
+            Dim command() As String = item.Split(New Char() {" "c}, 2)
+            tostorestring = tostorestring & """" & command(0).Replace("%20", " ") & """" & If(command.Length > 1, " " & command(1), "") & Environment.NewLine
         Next
-        ' Items are written exactly as they appear in the list, one per line.
+        ' Each item is written on its own line, the file name in quotes with its spaces restored.
         System.IO.File.WriteAllText(BatchFileSave.FileName, tostorestring)
         MsgBox("You will need to put the installers in the same folder as the generated file")
     End Sub
@@ -420,7 +421,11 @@ Public Class MainForm
     Public Sub Button7Click(sender As Object, e As EventArgs)
         ' The list is not rescanned after this. New installers only appear the next time the form
         ' is shown.
-        Process.Start(My.Application.Info.DirectoryPath)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            Process.Start("xdg-open", """" & My.Application.Info.DirectoryPath & """")
+        Else
+            Process.Start(My.Application.Info.DirectoryPath)
+        End If
         MsgBox("You Will Need To Restart VBDeploy Creator After You Put The Installers In The Folder")
     End Sub
 
