@@ -101,7 +101,7 @@ Public Class MainForm
         ' Most argument strings start with a space, and the list item adds another one when it
         ' joins the parts. Split(" ") then yields an empty token, which ends up as extra spaces in
         ' the saved arguments.
-        strArrays(1) = String.Concat(" ", fileName, " /quiet /norestart")
+        strArrays(1) = String.Concat(" """, fileName, """ /quiet /norestart")
         Return strArrays
     End Function
 
@@ -214,8 +214,9 @@ Public Class MainForm
     Sub ListBox1DragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs)
         If e.Data.GetDataPresent(DataFormats.Text) Then
             ' The drag data is the source index as text, set in ListBox1MouseDown. It is converted
-            ' back to an Integer here.
-            Dim selectedIndex As Integer = e.Data.GetData(DataFormats.Text)
+            ' back to an Integer here; text dropped from elsewhere that names no item is ignored.
+            Dim selectedIndex As Integer
+            If Not Integer.TryParse(e.Data.GetData(DataFormats.Text), selectedIndex) OrElse selectedIndex < 0 OrElse selectedIndex >= listBox1.Items.Count Then Exit Sub
             Dim i As Integer = listBox1.IndexFromPoint(listBox1.PointToClient(New Point(e.X, e.Y)))
             If i <> ListBox.NoMatches Then
                 Dim itemToMove As Object = listBox1.Items(selectedIndex)
@@ -256,9 +257,10 @@ Public Class MainForm
                 Exit Sub
             End If
             Me.textBox1.Text = Me.listBox1.Items(Me.listBox1.SelectedIndex)
-            ' The list stays disabled while editing, so SelectedIndex still points at the item
-            ' being edited when Save is clicked.
+            ' The list and the delete button stay disabled while editing, so SelectedIndex still
+            ' points at the item being edited when Save is clicked.
             Me.listBox1.Enabled = False
+            Me.button6.Enabled = False
             Me.textBox1.Enabled = True
             Me.button1.Text = "Save"
             editmode = True
@@ -268,6 +270,7 @@ Public Class MainForm
             Me.textBox1.Text = ""
             Me.textBox1.Enabled = False
             Me.listBox1.Enabled = True
+            Me.button6.Enabled = True
             editmode = False
         End If
 

@@ -69,7 +69,7 @@ Public Class MainFormTests
         Place("unins000.exe", "NSIS")
         Form.MainFormShown(Form, EventArgs.Empty)
         Assert.Equal(New String() {"Firefox%20Setup%201.exe -ms", "inno.exe  /sp- /silent /norestart", "msiexec.exe /qb- /i ""app.msi"" REBOOT=ReallySuppress",
-                                   "nsis.exe  /S", "run.bat ", "wusa.exe  KB1.msu /quiet /norestart"}, Items().OrderBy(Function(i) i, StringComparer.Ordinal))
+                                   "nsis.exe  /S", "run.bat ", "wusa.exe  ""KB1.msu"" /quiet /norestart"}, Items().OrderBy(Function(i) i, StringComparer.Ordinal))
         Assert.False(Find(Of Panel)("loadingPanel").Visible)
         Assert.Empty(Dialogs)
     End Sub
