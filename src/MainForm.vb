@@ -18,7 +18,6 @@ Public Class MainForm
         streamReader.Close()
 
         Dim installerName As String = installerFile.Name
-        Dim installerFullName As String = installerFile.FullName
         If (installerName.EndsWith("msi")) Then
             str = Nothing
             Return Me.InstallerTypeMSI(installerName)
@@ -334,7 +333,6 @@ Public Class MainForm
             Dim argstring As String = ""
 
             Dim command(-1) As String
-            Dim y(-1) As String
             For Each item As String In Me.listBox1.Items
                 command = item.Split(" ")
                 ' Each config line is "name^file^ args", where name is the part of the file name
@@ -370,7 +368,6 @@ Public Class MainForm
         Dim argstring As String = ""
 
         Dim command(-1) As String
-        Dim y(-1) As String
         For Each item As String In Me.listBox1.Items
             command = item.Split(" ")
             filestring = command(0).Split(".")(0).Replace(" ", "%20")
