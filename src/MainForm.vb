@@ -95,48 +95,48 @@ Public Class MainForm
     End Function
 
     Public Function InstallerTypeMSU(ByVal fileName As String) As String()
-        Dim strArrays() As String = New String((2 - 1)) { "", ""}
-        strArrays(0) = "wusa.exe"
+        Dim installer() As String = New String() { "", ""}
+        installer(0) = "wusa.exe"
         ' Most argument strings start with a space, and the list item adds another one when it
         ' joins the parts. Split(" ") then yields an empty token, which ends up as extra spaces in
         ' the saved arguments.
-        strArrays(1) = String.Concat(" """, fileName, """ /quiet /norestart")
-        Return strArrays
+        installer(1) = String.Concat(" """, fileName, """ /quiet /norestart")
+        Return installer
     End Function
 
     Public Function InstallerTypeMSI(ByVal fileName As String) As String()
-        Dim strArrays() As String = New String((2 - 1)) { "", ""}
-        strArrays(0) = "msiexec.exe"
-        strArrays(1) = String.Concat("/qb- /i """, fileName, """ REBOOT=ReallySuppress")
-        Return strArrays
+        Dim installer() As String = New String() { "", ""}
+        installer(0) = "msiexec.exe"
+        installer(1) = String.Concat("/qb- /i """, fileName, """ REBOOT=ReallySuppress")
+        Return installer
     End Function
 
     Public Function InstallerTypeBAT(ByVal fileName As String) As String()
-        Dim strArrays() As String = New String((2 - 1)) { "", ""}
-        strArrays(0) = fileName
-        strArrays(1) = ""
-        Return strArrays
+        Dim installer() As String = New String() { "", ""}
+        installer(0) = fileName
+        installer(1) = ""
+        Return installer
     End Function
 
     Public Function InstallerTypeWise(ByVal filename As String) As String()
-        Dim strArrays() As String = New String((2 - 1)) { "", ""}
-        strArrays(0) = filename
-        strArrays(1) = " /s"
-        Return strArrays
+        Dim installer() As String = New String() { "", ""}
+        installer(0) = filename
+        installer(1) = " /s"
+        Return installer
     End Function
 
     Public Function InstallerTypeInno(ByVal filename As String) As String()
-        Dim strArrays() As String = New String((2 - 1)) { "", ""}
-        strArrays(0) = filename
-        strArrays(1) = " /sp- /silent /norestart"
-        Return strArrays
+        Dim installer() As String = New String() { "", ""}
+        installer(0) = filename
+        installer(1) = " /sp- /silent /norestart"
+        Return installer
     End Function
 
     Public Function InstallerTypeNSIS(ByVal filename As String) As String()
-        Dim strArrays() As String = New String((2 - 1)) { "", ""}
-        strArrays(0) = filename
-        strArrays(1) = " /S"
-        Return strArrays
+        Dim installer() As String = New String() { "", ""}
+        installer(0) = filename
+        installer(1) = " /S"
+        Return installer
     End Function
 
     ''' <summary>
@@ -144,13 +144,11 @@ Public Class MainForm
     ''' and asks the user for a command line.
     ''' </summary>
     Public Function InstallerTypeOther(ByVal filename As String) As String()
-        Dim strArrays() As String = New String((2 - 1)) { filename, "OtherInstaller"}
-        Return strArrays
+        Return New String() {filename, "OtherInstaller"}
     End Function
 
     Public Function InstallerArgs(ByVal filename As String, ByVal args As String) As String()
-        Dim strArrays() As String = New String((2 - 1)) { filename, args}
-        Return strArrays
+        Return New String() {filename, args}
     End Function
     Public Sub MainFormLoad(ByVal sender As Object, ByVal e As EventArgs)
 
