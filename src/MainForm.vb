@@ -187,7 +187,7 @@ Public Class MainForm
             ' Spaces in the file name become %20 so that the first space in a list item always
             ' separates the file from its arguments. The save routines split on spaces and turn
             ' %20 back into spaces.
-            Me.listBox1.Items.Add(String.Concat(New String() {installer(0).Replace(" ", "%20"), " ", installer(1)}))
+            Me.listBox1.Items.Add(String.Concat(installer(0).Replace(" ", "%20"), " ", installer(1)))
 
         Next
         ' "*.ms*" picks up both .msi and .msu files.
