@@ -381,12 +381,12 @@ Public Class MainForm
 
         If simpleMode = False Then
             System.IO.File.WriteAllText(AutoInstallerSave.FileName, tostorestring)
-            Dim fileInfoVar As FileInfo
-            fileInfoVar = New System.IO.FileInfo(AutoInstallerSave.FileName)
+            Dim packageFile As FileInfo
+            packageFile = New System.IO.FileInfo(AutoInstallerSave.FileName)
 
             ' Entries hold bare file names. The installers are expected to sit beside the package
             ' file.
-            If fileInfoVar.DirectoryName = My.Application.Info.DirectoryPath Then
+            If packageFile.DirectoryName = My.Application.Info.DirectoryPath Then
 
             Else
                 MsgBox("You will need to put the installers in the same folder as the generated file")
